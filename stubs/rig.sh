@@ -6,16 +6,16 @@
 #                                   frequency in Hz to turn its dial, M<code> to set its mode
 # Mono's SerialPort cannot open a pty as it is (it sets DTR and RTS, which a pty lacks): the program
 # runs with MONO_CONFIG=/tmp/bandmap-mono.config, a copy of /etc/mono/config whose MonoPosixHelper
-# map names each serial function and sends set_signal to libc's sched_yield, which returns 0.
+# map sends set_signal to libc's sched_yield, which returns 0, and names each serial function (the
+# last entry's library serves the functions not named).
 set -euo pipefail
 here=$(cd "$(dirname "$0")" && pwd)
 config=/tmp/bandmap-mono.config
-entries=""
+entries='<dllentry dll="libc.so.6" name="set_signal" target="sched_yield"/>'
 for f in open_serial set_attributes write_serial read_serial close_serial discard_buffer \
          get_bytes_in_buffer poll_serial get_signals breakprop is_baud_rate_legal setup_baud_rate; do
   entries+="<dllentry dll=\"libMonoPosixHelper.so\" name=\"$f\" target=\"$f\"/>"
 done
-entries+='<dllentry dll="libc.so.6" name="set_signal" target="sched_yield"/>'
 sed -E "s#(<dllmap dll=\"MonoPosixHelper\"[^>]*)/>#\1>$entries</dllmap>#" /etc/mono/config > "$config"
 [ "${1:-config}" = config ] && exit 0
 
