@@ -8,13 +8,15 @@ Module Rig
 
     Private Freq As Long = 21023700
     Private ModeCode As Integer = 1
-    Private Line As IO.FileStream
+    Private LineIn As IO.FileStream
+    Private LineOut As IO.FileStream
 
     Sub Main(ByVal args As String())
         Dim model As String = args(0)
         Dim console As New Threading.Thread(AddressOf ReadConsole)
 
-        Line = New IO.FileStream(args(1), IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite, 1)
+        LineIn = New IO.FileStream(args(1), IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite, 1)
+        LineOut = New IO.FileStream(args(1), IO.FileMode.Open, IO.FileAccess.Write, IO.FileShare.ReadWrite, 1)
         console.IsBackground = True
         console.Start()
         Select Case model
@@ -31,10 +33,12 @@ Module Rig
         Dim text As String
 
         Do
-            text = Trim(System.Console.ReadLine())
+            text = System.Console.ReadLine()
             If text Is Nothing Then
                 Exit Sub
-            ElseIf UCase(Strings.Left(text, 1)) = "M" Then
+            End If
+            text = Trim(text)
+            If UCase(Strings.Left(text, 1)) = "M" Then
                 SetMode(CInt(Mid(text, 2)))
             ElseIf IsNumeric(text) Then
                 SetFreq(CLng(text))
@@ -53,7 +57,7 @@ Module Rig
     End Sub
 
     Private Function ReadByte() As Byte
-        Dim b As Integer = Line.ReadByte()
+        Dim b As Integer = LineIn.ReadByte()
 
         If b < 0 Then
             End
@@ -62,8 +66,8 @@ Module Rig
     End Function
 
     Private Sub Send(ByVal data As Byte())
-        Line.Write(data, 0, data.Length)
-        Line.Flush()
+        LineOut.Write(data, 0, data.Length)
+        LineOut.Flush()
     End Sub
 
     ''' <summary>
