@@ -158,10 +158,11 @@ Public Class RigLine
     Public Sub New(ByVal model As String)
         Socat = Process.Start("socat", "pty,raw,echo=0,link=" & Port & " pty,raw,echo=0,link=" & Other)
         Assert.True(WaitFor(Function() IO.File.Exists(Port) AndAlso IO.File.Exists(Other)))
-        Dim info As New ProcessStartInfo("mono", """" & AppDomain.CurrentDomain.BaseDirectory & "Rig.exe"" """ & model & """ " & Other)
+        Dim info As New ProcessStartInfo("mono", """" & IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Rig.exe") & """ """ & model & """ " & Other)
         info.UseShellExecute = False
         info.RedirectStandardInput = True
         info.RedirectStandardOutput = True
+        info.RedirectStandardError = True
         Rig = Process.Start(info)
         AddHandler Rig.OutputDataReceived, Sub(s, e)
                                                SyncLock Said
