@@ -267,7 +267,9 @@ Public Class BMdisplayForm
                         Cn.Open()
                         SQLCm.ExecuteNonQuery()
                         Cn.Close()
-                        DataGridView1.Rows.Remove(gridRow)     ' 表示上の行削除
+                        ' Deleting the bound DataRow takes its grid row away too. Mono's Rows.Remove of a
+                        ' bound row removes the wrong one once an earlier removal has shifted the rows.
+                        gridRow.DataBoundItem.Row.Delete()     ' 表示上の行削除
                     End If
                 Next
                 ' Commits the grid-side row removals in Table. It also clears the Modified state
