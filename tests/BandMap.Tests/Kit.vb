@@ -35,9 +35,8 @@ Public Module Kit
         If withFolder Then IO.Directory.CreateDirectory(DataFolder())
         Messages.Clear()
         Answer = DialogResult.OK
-        If Dismisser Is Nothing Then
-            Dismisser = New Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
-        End If
+        If Dismisser IsNot Nothing Then Dismisser.Dispose()
+        Dismisser = New Windows.Forms.Timer With {.Interval = 100, .Enabled = True}
     End Sub
 
     Public Function Start() As BandmapForm
@@ -66,17 +65,11 @@ Public Module Kit
 
     Private Sub Dismisser_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Dismisser.Tick
         Dim f As Form
-        Dim b As Button
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
             Select Case f.GetType().Name
                 Case "MessageBoxForm"
                     Messages.Add(Field(f, "msgbox_text"))
-                    For Each b In CType(Field(f, "buttons"), Button())
-                        If b IsNot Nothing AndAlso b.DialogResult = Answer OrElse Answer = DialogResult.OK Then
-                            b.PerformClick()
-                            Exit For
-                        End If
-                    Next
+                    f.DialogResult = Answer
                 Case "DialogForm"
                     If SaveAs Is Nothing Then
                         f.DialogResult = DialogResult.Cancel
