@@ -272,7 +272,7 @@ Public Class BMdisplayForm
                         gridRow.DataBoundItem.Row.Delete()     ' 表示上の行削除
                     End If
                 Next
-                ' Commits the grid-side row removals in Table. It also clears the Modified state
+                ' Commits the row deletions in Table. It also clears the Modified state
                 ' left on the rows by the frequency formatting in Load.
                 Table.AcceptChanges()
             End If

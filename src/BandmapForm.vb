@@ -14,7 +14,6 @@ Public Class BandmapForm
 
     Dim VerNum As String = "1.00"
 
-
     Public Declare Function timeGetTime Lib "winmm.dll" () As Integer
 
     ''' <summary>
