@@ -186,6 +186,8 @@ Public Class RigLine
         If Not Rig.HasExited Then Rig.Kill()
         If Not Socat.HasExited Then Socat.Kill()
         Socat.WaitForExit()
+        IO.File.Delete(Port)
+        IO.File.Delete(Other)
     End Sub
 
 End Class
