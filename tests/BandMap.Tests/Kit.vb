@@ -95,10 +95,12 @@ Public Module Kit
 
     Private Function FieldInfo(ByVal o As Object, ByVal name As String) As FieldInfo
         Dim t As Type = o.GetType()
-        Do Until t.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public) IsNot Nothing
+        Dim info As FieldInfo
+        Do
+            info = t.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
             t = t.BaseType
-        Loop
-        Return t.GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
+        Loop While info Is Nothing
+        Return info
     End Function
 
     ''' <summary>
@@ -107,6 +109,21 @@ Public Module Kit
     Public Function CallPrivate(ByVal o As Object, ByVal name As String, ParamArray args As Object()) As Object
         Return o.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(o, args)
     End Function
+
+    ''' <summary>
+    ''' The y of hz on the map as Paint last drew it.
+    ''' </summary>
+    Public Function RowOf(ByVal form As BandmapForm, ByVal hz As Double) As Integer
+        Return Field(form, "centerPos") + (hz / 1000 - Field(form, "dispFreq")) * Field(form, "Gap")
+    End Function
+
+    ''' <summary>
+    ''' Moves the mouse to (x, y) on the map, as the user does.
+    ''' </summary>
+    Public Sub Hover(ByVal form As BandmapForm, ByVal x As Integer, ByVal y As Integer)
+        Cursor.Position = form.PictureBox1.PointToScreen(New Point(x, y))
+        CallPrivate(form, "PictureBox1_MouseMove", form.PictureBox1, New MouseEventArgs(MouseButtons.None, 0, x, y, 0))
+    End Sub
 
     Public Function Stations(ByVal form As BandmapForm) As BMcallData()
         Return CType(Field(form, "BMdata"), BMcallData())

@@ -39,15 +39,6 @@ Public Class MapTests
         Return n
     End Function
 
-    Private Function RowOf(ByVal hz As Integer) As Integer
-        Return Field(Form, "centerPos") + (hz / 1000 - Field(Form, "dispFreq")) * Field(Form, "Gap")
-    End Function
-
-    Private Sub Hover(ByVal x As Integer, ByVal y As Integer)
-        Cursor.Position = Form.PictureBox1.PointToScreen(New Point(x, y))
-        CallPrivate(Form, "PictureBox1_MouseMove", Form.PictureBox1, New MouseEventArgs(MouseButtons.None, 0, x, y, 0))
-    End Sub
-
     Private Function Calls() As String()
         Return Stations(Form).Take(Field(Form, "dataCount") + 1).Select(Function(s) If(s.CallSign, "")).ToArray()
     End Function
@@ -60,7 +51,7 @@ Public Class MapTests
         Dim bmp As Bitmap = Shot()
         Assert.True(Count(bmp, Color.DarkGreen) > 100)
         Assert.True(Count(bmp, Color.YellowGreen) > 10)
-        Assert.True(Count(bmp, Color.Black, RowOf(21025000) - 6, RowOf(21025000) + 6) > 30)
+        Assert.True(Count(bmp, Color.Black, RowOf(Form, 21025000) - 6, RowOf(Form, 21025000) + 6) > 30)
         Assert.Equal(0, Count(bmp, Color.Red))
 
         Tune(20990000)
@@ -91,10 +82,10 @@ Public Class MapTests
         Note(Form, "JA1AAA", 21025000)
         Note(Form, "JA1BBB", 21030000)
         Tune(21023700)
-        Hover(120, RowOf(21025000))
+        Hover(Form, 120, RowOf(Form, 21025000))
         Assert.Equal({1, 0}, Stations(Form).Take(2).Select(Function(s) s.colorFlag))
         Assert.True(Count(Shot(), Color.Red, 18, 46) > 30)
-        Hover(40, RowOf(21025000))
+        Hover(Form, 40, RowOf(Form, 21025000))
         Assert.Equal(0, Stations(Form)(0).colorFlag)
         Assert.Equal(0, Count(Shot(), Color.Red))
     End Sub
@@ -110,7 +101,7 @@ Public Class MapTests
         Form.ContextMenuStrip1.Show(Form.PictureBox1, New Point(120, 100))
         Assert.False(Form.ContextMenuStrip1.Items(0).Visible)
         Form.ContextMenuStrip1.Close()
-        Hover(120, RowOf(21030000))
+        Hover(Form, 120, RowOf(Form, 21030000))
         Form.ContextMenuStrip1.Show(Form.PictureBox1, New Point(120, 100))
         Assert.True(Form.ContextMenuStrip1.Items(0).Visible)
         Form.この局を削除ToolStripMenuItem.PerformClick()
@@ -145,7 +136,7 @@ Public Class MapTests
         Form.ChangeColor("JA1AAA")
         Assert.Equal({2, 0, 0}, Stations(Form).Take(3).Select(Function(s) s.colorFlag))
         Tune(21023700)
-        Assert.True(Count(Shot(), Color.Brown, RowOf(21025000) - 6, RowOf(21025000) + 6) > 20)
+        Assert.True(Count(Shot(), Color.Brown, RowOf(Form, 21025000) - 6, RowOf(Form, 21025000) + 6) > 20)
     End Sub
 
     <Fact>

@@ -24,8 +24,7 @@ Public Class RigTests
     ''' Double-clicks the map on the row of kHz.
     ''' </summary>
     Private Sub DoubleClickAt(ByVal kHz As Integer)
-        Dim gap As Integer = Field(Form, "Gap")
-        Dim y As Integer = Field(Form, "centerPos") + (kHz - Field(Form, "dispFreq")) * gap + gap \ 2
+        Dim y As Integer = RowOf(Form, kHz * 1000) + Field(Form, "Gap") \ 2
         Cursor.Position = Form.PictureBox1.PointToScreen(New Point(40, y))
         CallPrivate(Form, "PictureBox1_MouseDoubleClick", Form.PictureBox1, New MouseEventArgs(MouseButtons.Left, 2, 40, y, 0))
     End Sub
@@ -113,10 +112,8 @@ Public Class RigTests
         Assert.Equal(1, Field(Form, "dataCount"))
 
         ' Hovering turns the call red; a double-click tunes the rig to it.
-        Dim gap As Integer = Field(Form, "Gap")
-        Dim y As Integer = Field(Form, "centerPos") + (21023.7 - Field(Form, "dispFreq")) * gap
-        Cursor.Position = Form.PictureBox1.PointToScreen(New Point(120, y))
-        CallPrivate(Form, "PictureBox1_MouseMove", Form.PictureBox1, New MouseEventArgs(MouseButtons.None, 0, 120, y, 0))
+        Dim y As Integer = RowOf(Form, 21023700)
+        Hover(Form, 120, y)
         Assert.Equal(1, Stations(Form)(0).colorFlag)
         CallPrivate(Form, "PictureBox1_MouseDoubleClick", Form.PictureBox1, New MouseEventArgs(MouseButtons.Left, 2, 120, y, 0))
         Assert.True(Line.Heard("FREQ 21023700"))
