@@ -452,12 +452,15 @@ Public Class BandmapForm
                         Exit Do
                     End If
 
-                    ' An entry older than 120 minutes is stored, then removed by shifting the rest
-                    ' down. Slot k then holds the next entry, which is checked against the dial on
-                    ' this pass but aged only on a later paint.
+                    ' An entry older than 120 minutes is stored unless it was restored from the
+                    ' database (readFlag 1), then removed by shifting the rest down. Slot k then
+                    ' holds the next entry, which is checked against the dial on this pass but aged
+                    ' only on a later paint.
                     If DateDiff(DateInterval.Minute, (DateTime.Parse(BMdata(k).qsoDate & " " & BMdata(k).qsoTime)), Now) > 120 Then
                         'データベースに登録
-                        AddWatchData(k)
+                        If BMdata(k).readFlag = 0 Then
+                            AddWatchData(k)
+                        End If
                         dataCount -= 1
 
                         For m = k To dataCount
