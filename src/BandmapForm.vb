@@ -1009,8 +1009,8 @@ Public Class BandmapForm
     End Function
 
     ''' <summary>
-    ''' Toggles the rig link. On a connect failure the flag is flipped back. Disconnecting resets
-    ''' the view to 21 MHz with no dial reading.
+    ''' Toggles the rig link. On a connect failure the flag is flipped back and the port and rig
+    ''' can be chosen again. Disconnecting resets the view to 21 MHz with no dial reading.
     ''' </summary>
     Private Sub TrxButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrxButton.Click
 
@@ -1038,6 +1038,8 @@ Public Class BandmapForm
             Else
                 MsgBox("COMポートへの接続に失敗しました。連動できません。", MsgBoxStyle.Critical)
                 TrxFlag = Not (TrxFlag)
+                ComComboBox.Enabled = True
+                TRxComboBox.Enabled = True
                 TrxButton.BackColor = Color.YellowGreen
                 Exit Sub
             End If
@@ -1068,15 +1070,15 @@ Public Class BandmapForm
     End Sub
 
     ''' <summary>
-    ''' Returns 0 on success and 1 when opening the port throws. Each rig gets its own speed, stop
-    ''' bits and line terminator, and ReadLine depends on that terminator.
+    ''' Returns 0 on success and 1 when naming or opening the port throws. Each rig gets its own
+    ''' speed, stop bits and line terminator, and ReadLine depends on that terminator.
     ''' </summary>
     Private Function ConnectToTRX(ByVal ComPort As String, ByVal TRx As String) As Integer
 
         TrxName = TRx
-        SerialPort1.PortName = ComPort
 
         Try
+            SerialPort1.PortName = ComPort
             Select Case TrxName
                 Case "IC-910", "IC-756", "IC-756PRO", "IC-756PRO2"
                     SerialPort1.BaudRate = 19200 'Linux用

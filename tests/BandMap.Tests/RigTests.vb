@@ -64,17 +64,21 @@ Public Class RigTests
     End Sub
 
     <Fact>
-    Public Sub PortThatFailsToOpenGivesItsMessageAndStaysUnlinked()
+    Public Sub NoPortOrOneThatFailsToOpenGivesItsMessageAndStaysUnlinked()
         Line = New RigLine("IC-756")
         Reset(True)
         Form = Start()
         Line.Dispose()
-        Form.ComComboBox.Text = RigLine.Port
         Form.TRxComboBox.Text = "IC-756"
-        Form.TrxButton.PerformClick()
-        Assert.True(WaitFor(Function() Messages.Contains("COMポートへの接続に失敗しました。連動できません。")))
-        Assert.False(Form.TrxFlag)
-        Assert.Equal(Color.YellowGreen, Form.TrxButton.BackColor)
+        For Each port As String In {"", RigLine.Port}
+            Messages.Clear()
+            Form.ComComboBox.Text = port
+            Form.TrxButton.PerformClick()
+            Assert.True(WaitFor(Function() Messages.Contains("COMポートへの接続に失敗しました。連動できません。")))
+            Assert.False(Form.TrxFlag)
+            Assert.True(Form.ComComboBox.Enabled AndAlso Form.TRxComboBox.Enabled)
+            Assert.Equal(Color.YellowGreen, Form.TrxButton.BackColor)
+        Next
         Line = Nothing
     End Sub
 
