@@ -713,12 +713,13 @@ Public Class BandmapForm
 
         Activate()
 
-        ' Clears the previous highlight only while it is still red.
+        ' Restores the previous highlight's colour only while it is still red; MouseLeave may
+        ' have restored it already. The station under the cursor is found again below.
         If posCall > -1 Then
             If BMdata(posCall).colorFlag = 1 Then
                 BMdata(posCall).colorFlag = c
-                posCall = -1
             End If
+            posCall = -1
         End If
 
         'DisplayRigのカーソルがタッチしている局に色を付ける

@@ -88,6 +88,14 @@ Public Class MapTests
         Hover(Form, 40, RowOf(Form, 21025000))
         Assert.Equal(0, Stations(Form)(0).colorFlag)
         Assert.Equal(0, Count(Shot(), Color.Red))
+
+        ' Out of the map and back on an empty spot: no station is left to delete or tune to.
+        Hover(Form, 120, RowOf(Form, 21030000))
+        CallPrivate(Form, "PictureBox1_MouseLeave", Form.PictureBox1, EventArgs.Empty)
+        Hover(Form, 120, RowOf(Form, 21027000))
+        Form.ContextMenuStrip1.Show(Form.PictureBox1, New Point(120, 100))
+        Assert.False(Form.ContextMenuStrip1.Items(0).Visible)
+        Form.ContextMenuStrip1.Close()
     End Sub
 
     <Fact>
