@@ -546,7 +546,7 @@ Public Class BandmapForm
                             ' x 12.
                             If (dispFreq - i) Mod 5 = 0 Then
                                 e.Graphics.DrawString(dispFreq - i, fnt, Brushes.DarkGreen, 17 + ((6 - Len(CStr(dispFreq))) * 5), centerPos - (i * Gap) - 7)
-                                If dispFreq + i = bsfreq OrElse dispFreq + i = bsfreq + bScope Then
+                                If dispFreq - i = bsfreq OrElse dispFreq - i = bsfreq + bScope Then
                                     e.Graphics.DrawLine(p, 62, centerPos - (i * Gap), 88, centerPos - (i * Gap))
                                 Else
                                     e.Graphics.DrawLine(p, 62, centerPos - (i * Gap), 75, centerPos - (i * Gap))
@@ -802,8 +802,8 @@ Public Class BandmapForm
     End Sub
 
     ''' <summary>
-    ''' Removes entries whose curFreq is in the same whole MHz as dispFreq; 21023 and 21400 both
-    ''' give 21.
+    ''' Removes entries whose curFreq is in the same band as dispFreq, found as the first band start
+    ''' in startFreq above each: 28010 and 29600 both give 50000.
     ''' </summary>
     Private Sub このバンドの局を全て削除ToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles このバンドの局を全て削除ToolStripMenuItem.Click
 
@@ -812,7 +812,7 @@ Public Class BandmapForm
         Do
             If BMdata(i).curFreq = "" Then
                 Exit Do
-            ElseIf Math.Floor(dispFreq / 1000) = Math.Floor(CInt(BMdata(i).curFreq) / 1000) Then
+            ElseIf Array.FindIndex(startFreq, Function(s) s > dispFreq) = Array.FindIndex(startFreq, Function(s) s > CInt(BMdata(i).curFreq)) Then
                 BMdata(i).Clear()
                 dataCount -= 1
                 For j = i To dataCount
