@@ -1510,7 +1510,7 @@ Public Class BandmapForm
 
         If inFreq > 0 Then
 
-            GetNomianlFreq(inFreq)
+            GetNominalFreq(inFreq)
 
             Call SelectMod()
 
@@ -1606,7 +1606,7 @@ Public Class BandmapForm
     ''' Sets f to the band key for iFreq in MHz. Outside every range f is left as it was, which
     ''' Timer1 has already set to 0. 1200 is chosen for 1260 to 1300 MHz.
     ''' </summary>
-    Public Function GetNomianlFreq(ByVal iFreq As Double) As Single
+    Public Function GetNominalFreq(ByVal iFreq As Double) As Single
 
         If 144 <= iFreq AndAlso iFreq <= 146 Then
             f = 144

@@ -8,11 +8,11 @@ Public Class BandTests
         Dim i As Integer
         For i = 0 To bands.GetLength(0) - 1
             SetField(form, "f", 0.0F)
-            Assert.Equal(CSng(bands(i, 1)), form.GetNomianlFreq(bands(i, 0)))
+            Assert.Equal(CSng(bands(i, 1)), form.GetNominalFreq(bands(i, 0)))
         Next
         For Each outside As Double In {2.5, 7.3, 29.7, 100, 1250}
             SetField(form, "f", 0.0F)
-            Assert.Equal(0.0F, form.GetNomianlFreq(outside))
+            Assert.Equal(0.0F, form.GetNominalFreq(outside))
         Next
         form.Dispose()
     End Sub
