@@ -65,11 +65,11 @@ Public Class BandmapForm
 
     Dim dataCount As Integer = 0
     ''' <summary>
-    ''' Index of the station under the mouse, -1 for none. c keeps that station's colorFlag so it
-    ''' can be restored after the red highlight.
+    ''' Index of the station under the mouse, -1 for none. posCallColor keeps that station's
+    ''' colorFlag so it can be restored after the red highlight.
     ''' </summary>
     Dim posCall As Integer = -1
-    Dim c As Integer = 0
+    Dim posCallColor As Integer = 0
 
     Dim fnt As New Font("MS UI Gothic", 9, FontStyle.Bold)
     Dim p As New Pen(Color.Black, 1)
@@ -428,7 +428,7 @@ Public Class BandmapForm
                     lastBfreq = bfreq
 
                     If posCall > -1 Then
-                        BMdata(posCall).colorFlag = c
+                        BMdata(posCall).colorFlag = posCallColor
                         posCall = -1
                     End If
 
@@ -438,7 +438,7 @@ Public Class BandmapForm
                     bGap = rxFreq
                     lastBfreq = bfreq
                     If posCall > -1 Then
-                        BMdata(posCall).colorFlag = c
+                        BMdata(posCall).colorFlag = posCallColor
                         posCall = -1
                     End If
                 End If
@@ -679,7 +679,7 @@ Public Class BandmapForm
         'Band Map上の局を指定してTRxの周波数を移動
         If posCall > -1 Then
             ' Tunes to the highlighted station's stored Hz and restores its colour.
-            BMdata(posCall).colorFlag = c
+            BMdata(posCall).colorFlag = posCallColor
             GoToFreq(BMdata(posCall).Freq)
             posCall = -1
         Else
@@ -717,7 +717,7 @@ Public Class BandmapForm
         ' have restored it already. The station under the cursor is found again below.
         If posCall > -1 Then
             If BMdata(posCall).colorFlag = 1 Then
-                BMdata(posCall).colorFlag = c
+                BMdata(posCall).colorFlag = posCallColor
             End If
             posCall = -1
         End If
@@ -736,13 +736,13 @@ Public Class BandmapForm
                     ' Matches a station within 125 Hz of the frequency under the cursor, which is
                     ' not rounded to the kHz. With several matches, the last one becomes posCall.
                     If Math.Abs(((dispFreq + ((RCpos.Y - centerPos) / Gap)) * 1000) - BMdata(i).Freq) < 125 Then
-                        c = BMdata(i).colorFlag
+                        posCallColor = BMdata(i).colorFlag
                         BMdata(i).colorFlag = 1
                         posCall = i
                     End If
                 ElseIf RCpos.Y < centerPos Then
                     If Math.Abs(((dispFreq - ((centerPos - RCpos.Y) / Gap)) * 1000) - BMdata(i).Freq) < 125 Then
-                        c = BMdata(i).colorFlag
+                        posCallColor = BMdata(i).colorFlag
                         BMdata(i).colorFlag = 1
                         posCall = i
                     End If
@@ -752,7 +752,7 @@ Public Class BandmapForm
         Else
 
             If posCall > -1 Then
-                BMdata(posCall).colorFlag = c
+                BMdata(posCall).colorFlag = posCallColor
             End If
 
         End If
@@ -771,7 +771,7 @@ Public Class BandmapForm
     Private Sub PictureBox1_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles PictureBox1.MouseLeave
 
         If posCall > -1 Then
-            BMdata(posCall).colorFlag = c
+            BMdata(posCall).colorFlag = posCallColor
         End If
 
     End Sub
