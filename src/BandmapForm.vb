@@ -291,7 +291,7 @@ Public Class BandmapForm
         Dim startPos As Integer = 0
         Dim sPos As Single = 0.0
         Dim m As Integer = 0
-        Dim vColor As Integer
+        Dim tenth As Integer
 
         Dim flag As Boolean = False
 
@@ -580,8 +580,8 @@ Public Class BandmapForm
                                     Exit Do
                                 End If
 
-                                For vColor = 0 To 9
-                                    If Math.Abs(((dispFreq + j) + (vColor / 10)) * 1000 - CInt(BMdata(k).Freq)) < 125 Then
+                                For tenth = 0 To 9
+                                    If Math.Abs(((dispFreq + j) + (tenth / 10)) * 1000 - CInt(BMdata(k).Freq)) < 125 Then
                                         If BMdata(k).colorFlag = 1 Then
                                             brs = Brushes.Red
                                             e.Graphics.DrawString(Format(CInt(BMdata(k).Freq), "#,0."), fnt, brs, 100, 20)
