@@ -995,18 +995,14 @@ Public Class BandmapForm
         'Example Return Value: IniFileRead("Option","Top","0","c:\MCP.ini")
 
         Dim tmpRead As String
-        Dim lpReturnedString As Long
-        Dim VBReadedString As String
         Dim ReadLen As Integer
 
         tmpRead = Space(255)
         ReadLen = Len(tmpRead)
 
-        lpReturnedString = GetPrivateProfileString(SecName, KeyName, DefValue, tmpRead, ReadLen, Filename)
+        GetPrivateProfileString(SecName, KeyName, DefValue, tmpRead, ReadLen, Filename)
 
-        VBReadedString = Strings.Left(tmpRead, InStr(tmpRead, vbNullChar) - 1)
-
-        IniFileRead = VBReadedString
+        IniFileRead = Strings.Left(tmpRead, InStr(tmpRead, vbNullChar) - 1)
     End Function
 
     ''' <summary>
