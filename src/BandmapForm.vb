@@ -781,20 +781,18 @@ Public Class BandmapForm
         Dim i As Integer
 
         If posCall > -1 Then
-            If posCall > -1 Then
 
-                ' Shifts the following entries down over posCall and clears the freed last slot.
-                ' Nothing is written to the database.
-                dataCount -= 1
+            ' Shifts the following entries down over posCall and clears the freed last slot.
+            ' Nothing is written to the database.
+            dataCount -= 1
 
-                For i = posCall To dataCount
-                    BMdata(i) = BMdata(i + 1)
-                Next
+            For i = posCall To dataCount
+                BMdata(i) = BMdata(i + 1)
+            Next
 
-                BMdata(dataCount).Clear()
-                posCall = -1
+            BMdata(dataCount).Clear()
+            posCall = -1
 
-            End If
         End If
 
         CallTextBox.Focus()
