@@ -171,7 +171,7 @@ Public Class BMdisplayForm
         Dim fileName As String
         Dim I As Integer
 
-        s = CStr(Format(Now(), "yyyyMMdd"))
+        s = Format(Now(), "yyyyMMdd")
         dlg.FileName = "BandMap" & s & ".csv"
         If dlg.ShowDialog() = DialogResult.OK Then ' Okボタンが押されたとき
             fileName = dlg.FileName

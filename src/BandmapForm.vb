@@ -688,9 +688,9 @@ Public Class BandmapForm
             ' centerPos does nothing.
             If mousePos.Y > centerPos Then
                 'GZO、FT1000MPの100Hzまでの仕様
-                GoToFreq(CStr(dispFreq + Math.Floor((mousePos.Y - centerPos) / Gap)) * 1000)
+                GoToFreq((dispFreq + Math.Floor((mousePos.Y - centerPos) / Gap)) * 1000)
             ElseIf mousePos.Y < centerPos Then
-                GoToFreq(CStr(dispFreq - Math.Floor((centerPos - mousePos.Y) / Gap)) * 1000)
+                GoToFreq((dispFreq - Math.Floor((centerPos - mousePos.Y) / Gap)) * 1000)
             Else
                 '何もしない
             End If
