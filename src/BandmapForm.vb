@@ -1078,22 +1078,22 @@ Public Class BandmapForm
                 Case "IC-910", "IC-756", "IC-756PRO", "IC-756PRO2"
                     SerialPort1.BaudRate = 19200 'Linux用
                     SerialPort1.StopBits = IO.Ports.StopBits.One
-                    SerialPort1.NewLine() = &HFD
+                    SerialPort1.NewLine = &HFD
                     SerialPort1.Open()
                 Case "K-3"
                     SerialPort1.BaudRate = 38400
                     SerialPort1.StopBits = IO.Ports.StopBits.One
-                    SerialPort1.NewLine() = ";"
+                    SerialPort1.NewLine = ";"
                     SerialPort1.Open()
                 Case "TS-790"
                     SerialPort1.BaudRate = 4800
                     SerialPort1.StopBits = IO.Ports.StopBits.Two
-                    SerialPort1.NewLine() = ";"
+                    SerialPort1.NewLine = ";"
                     SerialPort1.Open()
                 Case "FT1000MP MarkV"
                     SerialPort1.BaudRate = 4800
                     SerialPort1.StopBits = IO.Ports.StopBits.Two
-                    SerialPort1.NewLine() = vbCr
+                    SerialPort1.NewLine = vbCr
                     SerialPort1.Open()
             End Select
 
